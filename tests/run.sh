@@ -6,6 +6,14 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 home=$(mktemp -d)
 log=$(mktemp)
+# The SQL Server stand-in, on a port and data folder of its own, stopped by its process id at exit.
+dotnet build stubs/SqlServer -v q -nologo >/dev/null || exit 1
+export ALLAZA_TEST_DB_PORT=$((14330 + RANDOM % 1000))
+dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port $ALLAZA_TEST_DB_PORT --data "$home/sqldata" \
+    --schema src/Database/AllaZa.sql --database AllaZa >"$home/sqlserver.log" 2>&1 &
+sqlserver=$!
+trap 'kill $sqlserver 2>/dev/null' EXIT
+for _ in $(seq 100); do grep -q listening "$home/sqlserver.log" && break; sleep 0.2; done
 HOME=$home DOTNET_CLI_HOME=/tmp xvfb-run -a dotnet test tests/AllaZa.Tests 2>&1 | tee "$log"
 status=${PIPESTATUS[0]}
 summary=$(grep -E '(Passed|Failed)! +- Failed: ' "$log" | tail -1)

@@ -6,3 +6,17 @@ Public Module Ui
         Return CType(parent.Controls.Find(name, True)(0), T)
     End Function
 End Module
+
+' Points the add-in's settings at the SQL Server stand-in that tests/run.sh started.
+Public Module StandIn
+    Public ReadOnly Property Server() As String
+        Get
+            Return "127.0.0.1," & Environment.GetEnvironmentVariable("ALLAZA_TEST_DB_PORT")
+        End Get
+    End Property
+
+    Public Sub UseDatabase()
+        SaveSetting("AllaZa", "General", "DBServer", Server)
+        SaveSetting("AllaZa", "General", "Database", "AllaZa")
+    End Sub
+End Module
