@@ -366,6 +366,7 @@ Public Class Connect
     Private Sub CreateOfficeToolBar()
 
         TBar = AddOfficeToolBar(applicationObject, "CodeManager Tools", False)
+        cmdbarObj = TBar
     End Sub
     Private Sub CreateOfficeToolBarButtons()
 

@@ -115,10 +115,10 @@ Public Class VersionControl
                         Else
                             ' For example, a build field of 41 becomes 42.
                             aFileContent = aFileContent.Insert(aMatch.Index, CStr(CInt(aMatch.Value) + 1))
+                            ' Length change of the build field, used to shift the revision position. A
+                            ' change from 9 to 10 gives 1.
+                            theCurrentBuildCount = CStr(CDbl(aMatch.Value) + 1).Length - aMatch.Length
                         End If
-                        ' Length change of the build field, used to shift the revision position. A
-                        ' change from 9 to 10 gives 1.
-                        theCurrentBuildCount = CStr(CDbl(aMatch.Value) + 1).Length - aMatch.Length
                     End If
 
                     ' We are at the RevisionNumber

@@ -46,16 +46,34 @@ Namespace Microsoft.Office.Core
     End Class
 
     Public Class CommandBar
-        Public Name As String
-        Public Visible As Boolean
+        Private pName As String
+        ' The popup control whose items this bar holds; its caption is the bar's name.
+        Friend Popup As CommandBarControl
+        Private pVisible As Boolean
         Public ReadOnly Controls As CommandBarControls
         Friend ReadOnly Owner As CommandBars
 
         Public Sub New(ByVal owner As CommandBars, ByVal name As String)
             Me.Owner = owner
-            Me.Name = name
+            pName = name
             Controls = New CommandBarControls(Me)
         End Sub
+
+        Public Property Visible() As Boolean
+            Get
+                Return pVisible
+            End Get
+            Set(ByVal value As Boolean)
+                pVisible = value
+                If Owner IsNot Nothing Then Owner.OnChanged()
+            End Set
+        End Property
+
+        Public ReadOnly Property Name() As String
+            Get
+                Return If(Popup Is Nothing, pName, Popup.Caption)
+            End Get
+        End Property
 
         Public Sub Delete()
             If Owner IsNot Nothing Then Owner.Bars.Remove(Me) : Owner.OnChanged()
@@ -109,7 +127,7 @@ Namespace Microsoft.Office.Core
     End Class
 
     Public Class CommandBarControl
-        Public Caption As String = ""
+        Private pCaption As String = ""
         Public BeginGroup As Boolean
         Public Style As MsoButtonStyle
         Public FaceId As Integer
@@ -124,6 +142,16 @@ Namespace Microsoft.Office.Core
             Get
                 Return MsoControlType.msoControlButton
             End Get
+        End Property
+
+        Public Property Caption() As String
+            Get
+                Return pCaption
+            End Get
+            Set(ByVal value As String)
+                pCaption = value
+                If Parent IsNot Nothing Then Parent.Changed()
+            End Set
         End Property
 
         ''' <summary>Takes the face from the image on the clipboard.</summary>
@@ -151,6 +179,7 @@ Namespace Microsoft.Office.Core
 
         Public Sub New(ByVal owner As CommandBars)
             CommandBar = New CommandBar(owner, "")
+            CommandBar.Popup = Me
             Controls = CommandBar.Controls
         End Sub
 
