@@ -25,8 +25,6 @@ Public Class ucCodeLibrary
 	Public Property ApplicationObject() As EnvDTE.DTE
 		Get
 			' The getter reads clsSharedTest.ApplicationObject, not the field the setter writes.
-			' WriteToOutputPane checks the field, so output stays silent until the setter has been
-			' called.
 			Return clsSharedTest.ApplicationObject
 		End Get
 		Set(ByVal pNewValue As EnvDTE.DTE)
@@ -168,7 +166,7 @@ Public Class ucCodeLibrary
                     ' The database delete runs before the node is removed. If it throws, the catch
                     ' below leaves the tree unchanged.
                     Me.aCodeDBFunctions.DeleteCodeCategoryEntry(tag.EntryID)
-                    Me.tvMain.Nodes.Remove(Me.tvMain.SelectedNode)
+                    Me.tvMain.SelectedNode.Remove()
                 End If
             Else
                 MsgBox("Whilst there are entries listed for this category, you cannot delete the category, you do not have permission to delete it. You must delete all the entries first.", MsgBoxStyle.OKOnly + MsgBoxStyle.Information)
@@ -192,7 +190,7 @@ Public Class ucCodeLibrary
                 'confirm the delete
                 If MsgBox("Are you sure you wish to delete this code entry?", MsgBoxStyle.YesNo, "Delete Code Entry") = MsgBoxResult.Yes Then
                     Me.aCodeDBFunctions.DeleteCodeEntry(tag.CodeEntryID)
-                    Me.tvMain.Nodes.Remove(Me.tvMain.SelectedNode)
+                    Me.tvMain.SelectedNode.Remove()
                 End If
             Else
                 MsgBox("You are not the user who creating this code entry, and do not have permissions to delete it", MsgBoxStyle.OKOnly + MsgBoxStyle.Information)
@@ -421,7 +419,7 @@ Public Class ucCodeLibrary
         Next
     End Sub
     Private Sub WriteToOutputPane(ByVal Message As String)
-        If Me.pApplicationObject Is Nothing Then Exit Sub
+        If Me.ApplicationObject Is Nothing Then Exit Sub
         Trace.Write(Message)
         ' The pane lookup runs again on each write until a pane is found. Until then messages go
         ' only to Trace.

@@ -284,7 +284,7 @@ Partial Class frmAddCodeEntry
         Me.UcRTFEditor1.Location = New System.Drawing.Point(8, 8)
         Me.UcRTFEditor1.Name = "UcRTFEditor1"
         Me.UcRTFEditor1.RTFText = "{\rtf1\ansi\ansicpg1252\deff0\deflang2057{\fonttbl{\f0\fnil\fcharset222 Tahoma;}}" & _
-        Chr(13) & Chr(10) & "{\*\generator Riched20 5.40.11.2210;}\viewkind4\uc1\pard\f0\fs17\par" & Chr(13) & Chr(10) & "}" & Chr(13) & Chr(10) & Chr(0)
+        Chr(13) & Chr(10) & "{\*\generator Riched20 5.40.11.2210;}\viewkind4\uc1\pard\f0\fs17\par" & Chr(13) & Chr(10) & "}" & Chr(13) & Chr(10)
         Me.UcRTFEditor1.Size = New System.Drawing.Size(480, 280)
         Me.UcRTFEditor1.TabIndex = 0
         '

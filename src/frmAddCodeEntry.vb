@@ -169,16 +169,16 @@ Public Class frmAddCodeEntry
     ' Descrip:      Either saves or updates a code entry in the tblCodeEntry table
     '               depending on the UpdateOnSave property
     '               
-    ' Called By:
+    ' Called By:    frmAddCodeEntry_Closing, once the checks there have passed
     ' Calls:        SaveCode
     '               UpdateCode
     ' Parameters:   sender
     '               e
     '
     '********************************************************************************
-    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        ' btnOK has DialogResult OK, so the form starts closing only after this handler returns.
-        ' The save or update therefore runs before the checks in frmAddCodeEntry_Closing.
+    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' btnOK has DialogResult OK, so pressing it closes the form; the save or update runs from
+        ' frmAddCodeEntry_Closing only after its checks, so a refused entry is never stored.
         If Not UpdateOnSave Then
             '-- Save this code
             SaveCode()
@@ -526,6 +526,8 @@ Public Class frmAddCodeEntry
             ElseIf txtCaption.Text = "" Then
                 MsgBox("You must enter a caption")
                 e.Cancel = True
+            ElseIf Me.DialogResult = DialogResult.OK Then
+                btnOK_Click(Me, e)
             End If
 
         End If

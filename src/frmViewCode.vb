@@ -134,6 +134,7 @@ Public Class frmViewCode
         'adjust for blank line or line containing "End Module"
         oEditPoint.LineUp(1)
         oEditPoint.Insert(rtxtCode.Text)
+        pInsertSuccess = True
       End If
     End If
 

@@ -11,8 +11,9 @@ Partial Public Class ucRTFEditor
     End Sub
 
     Public Function TextEmpty() As Boolean
-        ' Counts plain-text characters only, so RTF formatting with no text still reads as empty.
-        If RichTextBox1.TextLength = 0 Then
+        ' Counts plain-text characters only, so RTF formatting with no text still reads as empty;
+        ' paragraph marks are formatting too (Mono's RichTextBox gives an empty \par one).
+        If RichTextBox1.Text.Trim(ControlChars.Cr, ControlChars.Lf).Length = 0 Then
             Return True
         Else
             Return False

@@ -20,7 +20,7 @@ id "$account" >/dev/null 2>&1 || useradd --badname -m "$account"
 dotnet build tests/AllaZa.Tests -nologo -v q || exit 1
 cp -r tests/AllaZa.Tests/bin/Debug/net48 "$home/bin"
 chown -R "$account:" "$home"
-(cd "$home" && runuser -u "$account" -- env HOME="$home" DOTNET_CLI_HOME="$home" ALLAZA_TEST_DB_PORT=$ALLAZA_TEST_DB_PORT \
+(cd "$home" && timeout 1800 runuser -u "$account" -- env HOME="$home" DOTNET_CLI_HOME="$home" ALLAZA_TEST_DB_PORT=$ALLAZA_TEST_DB_PORT \
     xvfb-run -a dotnet vstest "$home/bin/AllaZa.Tests.dll" "$@") 2>&1 | tee "$log"
 status=${PIPESTATUS[0]}
 summary=$(grep -E '(Passed|Failed)! +- Failed: ' "$log" | tail -1)

@@ -46,4 +46,22 @@ Public Class DataTests
         Dim thrown As Exception = Assert.ThrowsAny(Of Exception)(Sub() tier.GetDataScalar("select 1"))
         Assert.Contains("Cannot open database ""NoSuchDb""", thrown.Message)
     End Sub
+
+    ' Job 18's other calls: counts, data sets, the latest id, and stored procedures' data sets.
+    <Fact>
+    Public Sub CountsDataSetsAndLatestId()
+        Dim tier As New clsDbTier
+        Assert.Equal(9, tier.GetCount("select count(*) from lkpCodeEntryType"))
+        Assert.Equal(9, tier.GetDataSet("select * from lkpCodeEntryType").Tables(0).Rows.Count)
+        Assert.Equal(9, tier.GetLatestRecordID("lkpCodeEntryType", "EntryTypeID", ""))
+        Assert.Equal(1, tier.GetLatestRecordID("lkpCodeEntryType", "EntryTypeID", "where EntryTypeID < 0"))
+
+        Dim sp As New clsDBTierStoredProc
+        Dim found As DataSet = sp.GetDataSet("proc_SearchCode", "@SearchText", "no such text anywhere")
+        Assert.Equal(0, found.Tables(0).Rows.Count)
+        Dim usage As Integer = tier.GetCount("select count(*) from tblCodeUsage")
+        sp.GetDataSet("proc_LogCodeUsage", "@UserID", 1, ParameterDirection.Input, "@CodeEntryID", 1)
+        Assert.False(sp.HasError, sp.ErrorMessage)
+        Assert.Equal(usage + 1, tier.GetCount("select count(*) from tblCodeUsage"))
+    End Sub
 End Class

@@ -57,6 +57,7 @@ Public Class HostTests
         AddInPopup(host).Controls("Help").Execute()
         Dim about As frmAbout = Application.OpenForms.OfType(Of frmAbout)().Single()
         Assert.False(about.Modal)
+        Assert.StartsWith("CodeManager", about.Controls.OfType(Of Label)().Single().Text)
         about.Close()
         host.Disconnect()
     End Sub
@@ -93,7 +94,7 @@ Public Class HostTests
 
     ' Versioning switched off, or a Debug build under "Release Only", leaves the file as it was.
     <Fact>
-    public Sub BuildsVersioningLeavesAlone()
+    Public Sub BuildsVersioningLeavesAlone()
         Dim folder As String = Solution("1.0.41.0")
         Dim host As DteHost = LoadAddIn(folder)
         SaveSetting("AllaZa", "Versioning", "Enabled", "False")
