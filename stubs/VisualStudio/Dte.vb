@@ -173,12 +173,6 @@ Public Class CommandsHost
         AddHandler control.Click, Sub(c) command.Execute()
     End Sub
 
-    Public ReadOnly Property Count() As Integer
-        Get
-            Return Items.Count
-        End Get
-    End Property
-
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
         Return Items.Select(Function(c) Adapter.Wrap(Of EnvDTE.Command)(c)).ToList().GetEnumerator()
     End Function

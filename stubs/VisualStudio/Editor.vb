@@ -3,12 +3,10 @@
 Imports EnvDTE
 
 Public Class DocumentHost
-    Public ReadOnly FullName As String
     Public ReadOnly Name As String
     Public ReadOnly Editor As TextBox
 
     Public Sub New(ByVal host As DteHost, ByVal path As String)
-        FullName = path
         Name = IO.Path.GetFileName(path)
         Editor = host.MainWindow.Editor
         Editor.Text = IO.File.ReadAllText(path).Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)

@@ -22,17 +22,12 @@ Public Class SolutionHost
 End Class
 
 Public Class ProjectsHost
-    Implements IEnumerable
     Public ReadOnly DTE As Object
     Public ReadOnly Items As New List(Of ProjectHost)
 
     Public Sub New(ByVal host As DteHost)
         DTE = host
     End Sub
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return Items.Select(Function(p) Adapter.Wrap(Of EnvDTE.Project)(p)).ToList().GetEnumerator()
-    End Function
 End Class
 
 Public Class ProjectHost

@@ -87,12 +87,6 @@ Public Class OutputPanesHost
         RaiseEvent Changed(pane)
     End Sub
 
-    Public ReadOnly Property Count() As Integer
-        Get
-            Return Items.Count
-        End Get
-    End Property
-
     Public Function Item(ByVal index As Object) As OutputPaneHost
         If TypeOf index Is String Then Return Items.Find(Function(p) p.Name = CStr(index))
         Return Items(CInt(index) - 1)
@@ -115,15 +109,6 @@ Public Class OutputPaneHost
 
     Public Sub OutputString(ByVal value As String)
         Text.Append(value)
-        panes.OnChanged(Me)
-    End Sub
-
-    Public Sub Clear()
-        Text.Clear()
-        panes.OnChanged(Me)
-    End Sub
-
-    Public Sub Activate()
         panes.OnChanged(Me)
     End Sub
 End Class
