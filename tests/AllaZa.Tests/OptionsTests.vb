@@ -24,4 +24,21 @@ Public Class OptionsTests
         Find(Of Button)(again, "btnCancel").PerformClick()
         Assert.Equal("127.0.0.1", GetSetting("AllaZa", "General", "DBServer", ""))
     End Sub
+
+    ' Test Connection opens a connection with the typed server and database and says how it went.
+    <Fact>
+    Public Sub TestConnectionReportsTheOutcome()
+        Dim form As New frmOptions
+        form.Show()
+        Find(Of TextBox)(form, "txtServer").Text = Server
+        Dim said As New List(Of String)
+        For Each database As String In New String() {"AllaZa", "NoSuchDatabase"}
+            Find(Of TextBox)(form, "txtDatabase").Text = database
+            AnswerMessageBox("OK", said)
+            Find(Of Button)(form, "Button1").PerformClick()
+        Next
+        Assert.Equal("Connection Worked!", said(0))
+        Assert.StartsWith("Connection Failed : Cannot open database ""NoSuchDatabase""", said(1))
+        form.Close()
+    End Sub
 End Class
