@@ -300,7 +300,7 @@ Public Class CodeLibraryTests
                                       Find(Of Button)(f, "btnInsert").PerformClick()
                                   End Sub)
         tree.SelectedNode = entry
-        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tree, New Object() {EventArgs.Empty})
+        Raise(tree, "OnDoubleClick", EventArgs.Empty)
         Assert.EndsWith("' insertedEnd Module" & vbCrLf, editor.Text)
         Assert.Equal(usage + 2, Count("tblCodeUsage"))
     End Sub
@@ -342,7 +342,7 @@ Public Class CodeLibraryTests
                                       opened = f.Text
                                       f.Close()
                                   End Sub)
-        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(results, New Object() {EventArgs.Empty})
+        Raise(results, "OnDoubleClick", EventArgs.Empty)
         Assert.Equal("Viewing Code : Title" & unique, opened)
     End Sub
 End Class

@@ -38,7 +38,7 @@ Public Class FormTests
         form.Show()
         Dim box As RichTextBox = Find(Of RichTextBox)(editor, "RichTextBox1")
         Dim bar As ToolBar = Find(Of ToolBar)(editor, "ToolBar1")
-        Dim press As Action(Of Integer) = Sub(i) GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar, New Object() {New ToolBarButtonClickEventArgs(bar.Buttons(i))})
+        Dim press As Action(Of Integer) = Sub(i) Raise(bar, "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(i)))
         editor.RTFText = "{\rtf1\ansi\b\par\par}"
         Assert.True(editor.TextEmpty())
 

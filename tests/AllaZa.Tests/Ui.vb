@@ -46,13 +46,18 @@ Public Module Ui
         timer.Start()
     End Sub
 
+    ''' <summary>Raises a control's event as its own input would, through its On... method.</summary>
+    Public Sub Raise(ByVal control As Control, ByVal onMethod As String, ByVal e As EventArgs)
+        control.GetType().GetMethod(onMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, New Object() {e})
+    End Sub
+
     ''' <summary>Right-clicks the tree at node (its empty area for Nothing) and picks caption from the
     ''' context menu that builds.</summary>
     Public Sub ChooseFromMenu(ByVal library As Control, ByVal node As TreeNode, ByVal caption As String)
         Dim tree As TreeView = Find(Of TreeView)(library, "tvMain")
         tree.ExpandAll()
         Dim at As Point = If(node Is Nothing, New Point(5, tree.ClientSize.Height - 5), New Point(node.Bounds.X + 2, node.Bounds.Y + 2))
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tree, New Object() {New MouseEventArgs(MouseButtons.Right, 1, at.X, at.Y, 0)})
+        Raise(tree, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, at.X, at.Y, 0))
         tree.ContextMenu.MenuItems.Cast(Of MenuItem)().First(Function(m) m.Text = caption).PerformClick()
     End Sub
 
