@@ -14,9 +14,7 @@ Public Class WindowsHost
 
     Public Function Item(ByVal index As Object) As WindowHost
         If String.Equals(CStr(index), Constants.vsWindowKindOutput, StringComparison.OrdinalIgnoreCase) Then Return Output
-        Dim found As WindowHost = ToolWindows.Find(Function(w) w.Caption = CStr(index))
-        If found Is Nothing Then Throw New ArgumentException("There is no window " & CStr(index) & ".")
-        Return found
+        Throw New ArgumentException("There is no window " & CStr(index) & ".")
     End Function
 
     ''' <summary>Creates the control by its ProgId inside a new tool window, handed back through DocObj.</summary>
