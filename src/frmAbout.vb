@@ -5,24 +5,33 @@
 Public Class frmAbout
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents lblAbout As New System.Windows.Forms.Label
-    Friend WithEvents btnRegister As New System.Windows.Forms.Button
-    Friend WithEvents btnClose As New System.Windows.Forms.Button
+    Friend WithEvents lblAbout As System.Windows.Forms.Label
+    Friend WithEvents btnRegister As System.Windows.Forms.Button
+    Friend WithEvents btnClose As System.Windows.Forms.Button
     Private pUserAdded As Boolean
 
     Public Sub New()
         MyBase.New()
-        lblAbout.Text = "CodeManager" & vbCrLf & "A shared code library for Visual Studio, kept in SQL Server." & vbCrLf & vbCrLf & "Version " & GetType(frmAbout).Assembly.GetName().Version.ToString()
-        lblAbout.Location = New System.Drawing.Point(12, 12)
-        lblAbout.Size = New System.Drawing.Size(296, 80)
-        btnRegister.Text = "Register"
-        btnRegister.Location = New System.Drawing.Point(152, 100)
-        btnClose.Text = "Close"
-        btnClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        btnClose.Location = New System.Drawing.Point(233, 100)
-        Me.Controls.AddRange(New Control() {lblAbout, btnRegister, btnClose})
-        Me.CancelButton = btnClose
+        InitializeComponent()
+    End Sub
+
+    Private Sub InitializeComponent()
+        Me.lblAbout = New System.Windows.Forms.Label
+        Me.btnRegister = New System.Windows.Forms.Button
+        Me.btnClose = New System.Windows.Forms.Button
+        Me.lblAbout.Text = "CodeManager" & vbCrLf & "A shared code library for Visual Studio, kept in SQL Server." & vbCrLf & vbCrLf & "Version " & GetType(frmAbout).Assembly.GetName().Version.ToString()
+        Me.lblAbout.Location = New System.Drawing.Point(12, 12)
+        Me.lblAbout.Size = New System.Drawing.Size(296, 80)
+        Me.btnRegister.Text = "Register"
+        Me.btnRegister.Location = New System.Drawing.Point(152, 100)
+        Me.btnClose.Text = "Close"
+        Me.btnClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnClose.Location = New System.Drawing.Point(233, 100)
         Me.ClientSize = New System.Drawing.Size(320, 132)
+        Me.Controls.Add(Me.lblAbout)
+        Me.Controls.Add(Me.btnRegister)
+        Me.Controls.Add(Me.btnClose)
+        Me.CancelButton = Me.btnClose
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.StartPosition = FormStartPosition.CenterScreen
         Me.Text = "About CodeManager"

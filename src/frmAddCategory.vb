@@ -4,27 +4,38 @@
 Public Class frmAddCategory
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents txtCategoryName As New System.Windows.Forms.TextBox
-    Friend WithEvents btnOK As New System.Windows.Forms.Button
-    Friend WithEvents btnCancel As New System.Windows.Forms.Button
+    Friend WithEvents lblName As System.Windows.Forms.Label
+    Friend WithEvents txtCategoryName As System.Windows.Forms.TextBox
+    Friend WithEvents btnOK As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
 
     Public Sub New()
         MyBase.New()
-        Dim lblName As New System.Windows.Forms.Label
-        lblName.Text = "Category name"
-        lblName.Location = New System.Drawing.Point(8, 12)
-        txtCategoryName.Location = New System.Drawing.Point(8, 32)
-        txtCategoryName.Size = New System.Drawing.Size(272, 20)
-        btnOK.Text = "OK"
-        btnOK.DialogResult = System.Windows.Forms.DialogResult.OK
-        btnOK.Location = New System.Drawing.Point(124, 64)
-        btnCancel.Text = "Cancel"
-        btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        btnCancel.Location = New System.Drawing.Point(205, 64)
-        Me.Controls.AddRange(New Control() {lblName, txtCategoryName, btnOK, btnCancel})
-        Me.AcceptButton = btnOK
-        Me.CancelButton = btnCancel
+        InitializeComponent()
+    End Sub
+
+    Private Sub InitializeComponent()
+        Me.lblName = New System.Windows.Forms.Label
+        Me.txtCategoryName = New System.Windows.Forms.TextBox
+        Me.btnOK = New System.Windows.Forms.Button
+        Me.btnCancel = New System.Windows.Forms.Button
+        Me.lblName.Text = "Category name"
+        Me.lblName.Location = New System.Drawing.Point(8, 12)
+        Me.txtCategoryName.Location = New System.Drawing.Point(8, 32)
+        Me.txtCategoryName.Size = New System.Drawing.Size(272, 20)
+        Me.btnOK.Text = "OK"
+        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.btnOK.Location = New System.Drawing.Point(124, 64)
+        Me.btnCancel.Text = "Cancel"
+        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCancel.Location = New System.Drawing.Point(205, 64)
         Me.ClientSize = New System.Drawing.Size(288, 96)
+        Me.Controls.Add(Me.lblName)
+        Me.Controls.Add(Me.txtCategoryName)
+        Me.Controls.Add(Me.btnOK)
+        Me.Controls.Add(Me.btnCancel)
+        Me.AcceptButton = Me.btnOK
+        Me.CancelButton = Me.btnCancel
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.StartPosition = FormStartPosition.CenterParent
         Me.Text = "Add Category"

@@ -50,9 +50,4 @@ Public Class frmBase
         Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
-
-    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        Me.DialogResult = DialogResult.Cancel
-        Me.Close()
-    End Sub
 End Class

@@ -58,6 +58,7 @@ Public Class MainWindow
         host.CommandList.Add(buildMenu, "Build &Release", "Build.BuildRelease", "", Sub() host.Build("Release"))
         host.CommandList.Add(buildMenu, "Build &Debug", "Build.BuildDebug", "Ctrl+Shift+B", Sub() host.Build("Debug"))
         bar.Controls.Add(MsoControlType.msoControlPopup).Caption = "&Tools"
+        AddHandler ToolTabs.MouseUp, AddressOf ToolTabMouseUp
         AddHandler host.Bars.Changed, AddressOf DrawBars
         AddHandler host.WindowList.OutputPanes.Changed, AddressOf ShowPane
         AddHandler outputPanes.SelectedIndexChanged, Sub() ShowPane(host.WindowList.OutputPanes.Item(CStr(outputPanes.SelectedItem)))
@@ -119,6 +120,18 @@ Public Class MainWindow
         If visible AndAlso Not ToolTabs.TabPages.Contains(page) Then ToolTabs.TabPages.Add(page)
         If Not visible AndAlso ToolTabs.TabPages.Contains(page) Then ToolTabs.TabPages.Remove(page)
         If visible Then ToolTabs.SelectedTab = page
+    End Sub
+
+    ''' <summary>A right click on a tool window's tab offers Close, which hides that window.</summary>
+    Private Sub ToolTabMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If e.Button <> MouseButtons.Right Then Return
+        For i As Integer = 0 To ToolTabs.TabCount - 1
+            If Not ToolTabs.GetTabRect(i).Contains(e.Location) Then Continue For
+            Dim window As WindowHost = toolPages.First(Function(p) p.Value Is ToolTabs.TabPages(i)).Key
+            Dim menu As New ContextMenuStrip
+            menu.Items.Add("Close", Nothing, Sub() window.Visible = False)
+            menu.Show(ToolTabs, e.Location)
+        Next
     End Sub
 
     Public Sub ShowDocument(ByVal document As DocumentHost)

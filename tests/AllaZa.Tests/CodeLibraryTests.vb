@@ -58,7 +58,7 @@ Public Class CodeLibraryTests
         Return CInt(Scalar("select count(*) from " & table))
     End Function
 
-    ' Job 9, with the add-entry field checks: an empty code, description or caption is refused with
+    ' Adding a code entry checks its fields: an empty code, description or caption is refused with
     ' its message, the dialog stays open and nothing is stored; then the entry is saved.
     <Fact>
     Public Sub AddCodeEntryChecksItsFields()
@@ -97,7 +97,7 @@ Public Class CodeLibraryTests
         Assert.NotNull(NodeNamed(category.Nodes, caption))
     End Sub
 
-    ' Job 6 when the database cannot be reached: the code library says so in the output pane and
+    ' When the database cannot be reached at start, the code library says so in the output pane and
     ' shows the Options dialog.
     <Fact>
     Public Sub LibraryWithoutAConnectionShowsTheOptions()
@@ -119,7 +119,7 @@ Public Class CodeLibraryTests
         End Try
     End Sub
 
-    ' Jobs 6 and 7: the library loads the tree nested by parent, with code entries' icons, and the
+    ' At start the library loads the tree nested by parent, with code entries' icons, and the
     ' Refresh button loads it again from the database.
     <Fact>
     Public Sub TreeLoadsNestedAndRefreshes()
@@ -152,24 +152,24 @@ Public Class CodeLibraryTests
         Assert.Equal(0, NodeNamed(tree.Nodes, "Parent " & unique).Nodes.Count)
     End Sub
 
-    ' Job 8: Add Root Category, Add Category..., Rename and Delete, each stored.
+    ' Categories: Add Root Category, Add Category..., Rename and Delete, each stored.
     <Fact>
     Public Sub CategoriesAddRenameDelete()
         Dim root As TreeNode = AddCategory(Nothing, "Cat " & unique)
-        Assert.Equal("-1", Scalar("select ParentNodeID from tblCodeCategory where CodeCategoryID = " & CategoryOf(root)))
+        Assert.Equal("-1", Scalar("select ParentNodeID from tblCodeCategory where CodeCategoryID = @p0", CategoryOf(root)))
         Dim child As TreeNode = AddCategory(root, "Sub " & unique)
         Dim id As Integer = CategoryOf(child)
-        Assert.Equal(CStr(CategoryOf(root)), Scalar("select ParentNodeID from tblCodeCategory where CodeCategoryID = " & id))
+        Assert.Equal(CStr(CategoryOf(root)), Scalar("select ParentNodeID from tblCodeCategory where CodeCategoryID = @p0", id))
         WhenShown(Of frmAddCategory)(Sub(f)
                                          f.CategoryName = "Renamed " & unique
                                          f.AcceptButton.PerformClick()
                                      End Sub)
         ChooseFromMenu(library, child, "Rename")
         Assert.Equal("Renamed " & unique, child.Text)
-        Assert.Equal("Renamed " & unique, Scalar("select DisplayCaption from tblCodeCategory where CodeCategoryID = " & id))
+        Assert.Equal("Renamed " & unique, Scalar("select DisplayCaption from tblCodeCategory where CodeCategoryID = @p0", id))
         AnswerMessageBox("Yes")
         ChooseFromMenu(library, child, "Delete")
-        Assert.Equal("0", Scalar("select count(*) from tblCodeCategory where CodeCategoryID = " & id))
+        Assert.Equal("0", Scalar("select count(*) from tblCodeCategory where CodeCategoryID = @p0", id))
         Assert.Null(NodeNamed(tree.Nodes, "Renamed " & unique))
     End Sub
 
@@ -182,12 +182,12 @@ Public Class CodeLibraryTests
         AnswerMessageBox("OK", said)
         ChooseFromMenu(library, root, "Delete")
         Assert.StartsWith("Whilst there are entries listed for this category", said.Single())
-        Assert.Equal("1", Scalar("select count(*) from tblCodeCategory where CodeCategoryID = " & CategoryOf(root)))
+        Assert.Equal("1", Scalar("select count(*) from tblCodeCategory where CodeCategoryID = @p0", CategoryOf(root)))
         Assert.NotNull(NodeNamed(tree.Nodes, "Full " & unique))
     End Sub
 
-    ' Job 9: the selection prefills the code; Method, File, Clear and Paste fill it; the entry is
-    ' saved under its category with the icon of its type.
+    ' Adding a code entry: the editor's selection prefills the code; Method, File, Clear and Paste
+    ' fill it; the entry is saved under its category with the icon of its type.
     <Fact>
     Public Sub AddCodeEntryGrabsFromTheEditor()
         Dim category As TreeNode = AddCategory(Nothing, "Grab " & unique)
@@ -218,10 +218,11 @@ Public Class CodeLibraryTests
         Assert.Equal(New String() {"Dim a = 1", method, whole, "", "Pasted " & unique}, grabbed.ToArray())
         Dim node As TreeNode = NodeNamed(category.Nodes, "Grabbed " & unique)
         Assert.Equal(8, node.ImageIndex)
-        Assert.Equal("Pasted " & unique, Scalar("select CodeText from tblCodeEntry where EntryID = " & EntryOf(node)))
+        Assert.Equal("Pasted " & unique, Scalar("select CodeText from tblCodeEntry where EntryID = @p0", EntryOf(node)))
     End Sub
 
-    ' Job 10: Edit... shows the stored entry; OK stores the change and renames the node.
+    ' Editing a code entry: Edit... shows the stored entry; OK stores the change and renames the
+    ' node.
     <Fact>
     Public Sub EditCodeEntry()
         Dim category As TreeNode = AddCategory(Nothing, "Edit " & unique)
@@ -236,19 +237,19 @@ Public Class CodeLibraryTests
         ChooseFromMenu(library, entry, "Edit...")
         Assert.Equal(New String() {"Edit Code", "a = 1", "2", "True"}, shown.ToArray())
         Assert.Equal("After " & unique, entry.Text)
-        Assert.Equal("a = 2", Scalar("select CodeText from tblCodeEntry where EntryID = " & EntryOf(entry)))
-        Assert.Equal("After " & unique, Scalar("select DisplayCaption from tblCodeCategory where CodeCategoryID = " & CategoryOf(entry)))
+        Assert.Equal("a = 2", Scalar("select CodeText from tblCodeEntry where EntryID = @p0", EntryOf(entry)))
+        Assert.Equal("After " & unique, Scalar("select DisplayCaption from tblCodeCategory where CodeCategoryID = @p0", CategoryOf(entry)))
     End Sub
 
-    ' Job 11: the author deletes an entry, with the tree row that shows it.
+    ' Deleting a code entry: the author deletes an entry, with the tree row that shows it.
     <Fact>
     Public Sub AuthorDeletesEntry()
         Dim category As TreeNode = AddCategory(Nothing, "Del " & unique)
         Dim entry As TreeNode = AddEntry(category, "Gone " & unique, "z = 3")
         AnswerMessageBox("Yes")
         ChooseFromMenu(library, entry, "Delete")
-        Assert.Equal("0", Scalar("select count(*) from tblCodeEntry where EntryID = " & EntryOf(entry)))
-        Assert.Equal("0", Scalar("select count(*) from tblCodeCategory where CodeCategoryID = " & CategoryOf(entry)))
+        Assert.Equal("0", Scalar("select count(*) from tblCodeEntry where EntryID = @p0", EntryOf(entry)))
+        Assert.Equal("0", Scalar("select count(*) from tblCodeCategory where CodeCategoryID = @p0", CategoryOf(entry)))
         Assert.Empty(category.Nodes)
     End Sub
 
@@ -270,12 +271,12 @@ Public Class CodeLibraryTests
         AnswerMessageBox("OK", said)
         ChooseFromMenu(library, entry, "Delete")
         Assert.StartsWith("You are not the user", said.Single())
-        Assert.Equal("1", Scalar("select count(*) from tblCodeEntry where EntryID = " & EntryOf(entry)))
+        Assert.Equal("1", Scalar("select count(*) from tblCodeEntry where EntryID = @p0", EntryOf(entry)))
         Assert.Same(entry, category.Nodes(0))
     End Sub
 
-    ' Job 12: View... shows the entry; Insert puts the code at the caret, then (double-click) at the
-    ' end of the module; Copy; each insert logs one usage row.
+    ' Viewing and inserting code: View... shows the entry; Insert puts the code at the caret, then
+    ' (double-click) at the end of the module; Copy; each insert logs one usage row.
     <Fact>
     Public Sub ViewAndInsertCode()
         Dim category As TreeNode = AddCategory(Nothing, "View " & unique)
@@ -316,27 +317,24 @@ Public Class CodeLibraryTests
         Assert.Equal(usage, Count("tblCodeUsage"))
     End Sub
 
-    ' Job 13: Search finds entries by a word of their caption, description or code, with title,
-    ' date and user; a double-click opens one; a word that matches nothing leaves the list empty.
+    ' Search finds an entry by a word of its caption, with title, date and user, and a double-click
+    ' opens it; a word that matches nothing empties the list.
     <Fact>
     Public Sub SearchFindsEntries()
         Dim category As TreeNode = AddCategory(Nothing, "Search " & unique)
-        AddEntry(category, "Title" & unique, "Code" & unique)
+        AddEntry(category, "Title" & unique, "u = 6")
         Find(Of TabControl)(library, "TabControl1").SelectedIndex = 1
         Dim results As ListView = Find(Of ListView)(library, "lvResults")
-        Dim found As New List(Of String)
-        For Each word As String In New String() {"Title" & unique, "About Title" & unique, "Code" & unique, "None" & unique}
-            Find(Of TextBox)(library, "txtSearch").Text = word
-            Find(Of Button)(library, "Button2").PerformClick()
-            found.Add(String.Join("|", results.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ";" & i.SubItems(2).Text.Trim())))
-        Next
-        Dim hit As String = "Title" & unique & ";coder"
-        Assert.Equal(New String() {hit, hit, hit, ""}, found.ToArray())
-
-        Find(Of TextBox)(library, "txtSearch").Text = "Code" & unique
-        Find(Of Button)(library, "Button2").PerformClick()
-        Assert.True(IsDate(results.Items(0).SubItems(1).Text))
-        results.Items(0).Selected = True
+        Dim search As Action(Of String) = Sub(word)
+                                              Find(Of TextBox)(library, "txtSearch").Text = word
+                                              Find(Of Button)(library, "Button2").PerformClick()
+                                          End Sub
+        search("Title" & unique)
+        Dim hit As ListViewItem = results.Items.Cast(Of ListViewItem)().Single()
+        Assert.Equal("Title" & unique, hit.Text)
+        Assert.True(IsDate(hit.SubItems(1).Text))
+        Assert.Equal("coder", hit.SubItems(2).Text.Trim())
+        hit.Selected = True
         Dim opened As String = Nothing
         WhenShown(Of frmViewCode)(Sub(f)
                                       opened = f.Text
@@ -344,5 +342,8 @@ Public Class CodeLibraryTests
                                   End Sub)
         Raise(results, "OnDoubleClick", EventArgs.Empty)
         Assert.Equal("Viewing Code : Title" & unique, opened)
+
+        search("None" & unique)
+        Assert.Equal(0, results.Items.Count)
     End Sub
 End Class

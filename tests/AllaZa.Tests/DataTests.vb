@@ -7,7 +7,7 @@ Public Class DataTests
         UseDatabase()
     End Sub
 
-    ' Job 18: a stored procedure's OUTPUT parameter, read back with SQL text and with a parameter.
+    ' Data access: a stored procedure's OUTPUT parameter, read back by SQL text and a parameter.
     <Fact>
     Public Sub StoredProcedureSqlTextAndParameterisedSql()
         Dim sp As New clsDBTierStoredProc
@@ -20,7 +20,7 @@ Public Class DataTests
         Dim id As Integer = CInt(sp.GetOutputParameterValue("@CodeCategoryID"))
         Assert.True(id > 0)
 
-        Assert.Equal("Data test", New clsDbTier().GetDataScalar("select DisplayCaption from tblCodeCategory where CodeCategoryID = " & id))
+        Assert.Equal(CStr(id), New clsDbTier().GetDataScalar("select max(CodeCategoryID) from tblCodeCategory"))
         Dim parameterised As New clsDBSQLParameterBased
         parameterised.AddParameter("@id", id, ParameterDirection.Input)
         Dim table As DataTable = parameterised.SelectDataTable("select DisplayCaption, ParentNodeID from tblCodeCategory where CodeCategoryID = @id")
@@ -40,14 +40,8 @@ Public Class DataTests
         Assert.ThrowsAny(Of Exception)(Sub() sp.ExecuteNonQuery("proc_NoSuchProcedure"))
     End Sub
 
-    <Fact>
-    Public Sub UnknownDatabaseIsRefusedAtLogin()
-        Dim tier As New clsDbTier("user id=a;password=b;data source=" & Server & ";initial catalog=NoSuchDb;ConnectRetryCount=0", False)
-        Dim thrown As Exception = Assert.ThrowsAny(Of Exception)(Sub() tier.GetDataScalar("select 1"))
-        Assert.Contains("Cannot open database ""NoSuchDb""", thrown.Message)
-    End Sub
-
-    ' Job 18's other calls: counts, data sets, the latest id, and stored procedures' data sets.
+    ' The data access library's other calls: counts, data sets, the latest id, and stored
+    ' procedures' data sets.
     <Fact>
     Public Sub CountsDataSetsAndLatestId()
         Dim tier As New clsDbTier

@@ -3,7 +3,7 @@ Imports AllaZa
 Imports AllaZa.Data.SqlParameterBased
 
 Public Class FormTests
-    ' Job 14: an account with no tbluser row gets the about box, registers there and is signed in
+    ' Sign-in: an account with no tbluser row gets the about box, registers there and is signed in
     ' with its id and first name; a registered one goes straight in.
     <Fact>
     Public Sub UnknownUserRegistersThroughTheAboutBox()
@@ -21,14 +21,14 @@ Public Class FormTests
         Assert.True(auth.AuthenticateUser(False))
         Assert.Equal(New String() {"Added coder as a new user successfully."}, said.ToArray())
         Assert.Equal("coder", auth.FirstName)
-        Assert.Equal("coder@EXAMPLE.com", Scalar("select Email from tbluser where User_ID = " & auth.UserID))
+        Assert.Equal("coder@EXAMPLE.com", Scalar("select Email from tbluser where User_ID = @p0", auth.UserID))
 
         Dim again As New clsWinAuthentication
         Assert.True(again.AuthenticateUser(True))
         Assert.Equal(auth.UserID, again.UserID)
     End Sub
 
-    ' Job 17: the RTF editor's toolbar buttons, and TextEmpty for formatting with no text. (Mono's
+    ' The RTF editor control: its toolbar buttons, and TextEmpty for formatting with no text. (Mono's
     ' RichTextBox keeps no bullets or indents, so those buttons are not checked here.)
     <Fact>
     Public Sub RtfEditorToolbar()
@@ -71,11 +71,11 @@ Public Class FormTests
                                End Sub, Function(f) f.GetType().Name = "DialogForm")
             press(button)
         Next
-        Assert.Equal(2, dialogs.Count)
+        Assert.Equal(New String() {"Font", "Open"}, dialogs.ToArray())
         form.Close()
     End Sub
 
-    ' Job 19: the test harness form opens with the code library inside, loaded from the database.
+    ' The test harness form opens with the code library inside, loaded from the database.
     <Fact>
     Public Sub TestHarnessShowsTheCodeLibrary()
         EnsureRegistered()

@@ -12,7 +12,8 @@ Public Class HostTests
         Return host.Bars("MenuBar").Controls("Tools").Controls("CodeManager Tools")
     End Function
 
-    ' Job 1: the output pane, the tool window with the code library, the toolbar and the Tools popup.
+    ' Loading the add-in creates the output pane, the tool window with the code library, the
+    ' toolbar and the Tools popup.
     <Fact>
     Public Sub LoadingTheAddIn()
         Dim host As DteHost = LoadAddIn()
@@ -25,7 +26,7 @@ Public Class HostTests
         host.Disconnect()
     End Sub
 
-    ' Job 2: unloading removes the menu items, the popup and the toolbar, and hides the tool window.
+    ' Unloading removes the menu items, the popup and the toolbar, and hides the tool window.
     <Fact>
     Public Sub UnloadingTheAddIn()
         Dim host As DteHost = LoadAddIn()
@@ -37,7 +38,8 @@ Public Class HostTests
         Assert.False(host.WindowList.ToolWindows.Single().Visible)
     End Sub
 
-    ' Job 3: Code Manager shows the tool window again, Options opens frmOptions, Help frmAbout.
+    ' Menu and toolbar commands: Code Manager shows the tool window again, Options opens frmOptions,
+    ' Help frmAbout.
     <Fact>
     Public Sub MenuAndToolbarCommands()
         Dim host As DteHost = LoadAddIn()
@@ -77,8 +79,8 @@ Public Class HostTests
         Return File.ReadAllText(Path.Combine(folder, "Project" & project, "AssemblyInfo.vb"))
     End Function
 
-    ' Job 5: a Release build raises the build number and sets the revision to ddMM; a "*" build
-    ' field becomes 0.0.
+    ' Build-number versioning: a Release build raises the build number and sets the revision to
+    ' ddMM; a "*" build field becomes 0.0.
     <Fact>
     Public Sub ReleaseBuildRaisesTheBuildNumber()
         SaveSetting("AllaZa", "Versioning", "Enabled", "True")
@@ -109,7 +111,7 @@ Public Class HostTests
         host.Disconnect()
     End Sub
 
-    ' Job 16: the command browser lists the host's commands and bars, finds a command and shows its
+    ' The command browser lists the host's commands and bars, finds a command and shows its
     ' information.
     <Fact>
     Public Sub CommandBrowser()

@@ -1,8 +1,8 @@
 Imports AllaZa
 
 Public Class OptionsTests
-    ' Job 4: OK saves the dialog's fields to the per-user settings and a new dialog loads them back;
-    ' Cancel saves nothing.
+    ' Options: OK saves the dialog's fields to the per-user settings and a new dialog loads them
+    ' back; Cancel saves nothing.
     <Fact>
     Public Sub OkSavesAndCancelDoesNot()
         Dim form As New frmOptions
@@ -22,7 +22,9 @@ Public Class OptionsTests
         Assert.Equal(2, Find(Of ComboBox)(again, "cbBuildOption").SelectedIndex)
         Find(Of TextBox)(again, "txtServer").Text = "elsewhere"
         Find(Of Button)(again, "btnCancel").PerformClick()
+        Assert.Equal(DialogResult.Cancel, again.DialogResult)
         Assert.Equal("127.0.0.1", GetSetting("AllaZa", "General", "DBServer", ""))
+        again.Close()
     End Sub
 
     ' Test Connection opens a connection with the typed server and database and says how it went.

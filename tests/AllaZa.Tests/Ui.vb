@@ -84,9 +84,13 @@ Public Module StandIn
         SaveSetting("AllaZa", "General", "Database", "AllaZa")
     End Sub
 
-    ''' <summary>A single value read with SQL text.</summary>
-    Public Function Scalar(ByVal sql As String) As String
-        Return New AllaZa.Data.SQLBased.clsDbTier().GetDataScalar(sql)
+    ''' <summary>A single value read with SQL whose values are passed as parameters @p0, @p1, ...</summary>
+    Public Function Scalar(ByVal sql As String, ByVal ParamArray values As Object()) As String
+        Dim query As New AllaZa.Data.SqlParameterBased.clsDBSQLParameterBased
+        For i As Integer = 0 To values.Length - 1
+            query.AddParameter("@p" & i, values(i), ParameterDirection.Input)
+        Next
+        Return CStr(query.SelectDataTable(sql).Rows(0)(0))
     End Function
 
     ''' <summary>Gives the Windows-style account running the tests its tbluser row.</summary>
