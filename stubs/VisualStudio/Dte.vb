@@ -8,7 +8,7 @@ Public Class DteHost
     Public ReadOnly Bars As New CommandBars
     Public ReadOnly WindowList As WindowsHost
     Public ReadOnly EventList As New EventsHost
-    Public ReadOnly CommandList As CommandsHost
+    Public ReadOnly CommandList As New CommandsHost
     Public ReadOnly SolutionFolder As SolutionHost
     Public ReadOnly MainWindow As MainWindow
     ' The open document, Nothing when none is open.
@@ -20,7 +20,6 @@ Public Class DteHost
         Dte = Adapter.Wrap(Of EnvDTE.DTE)(Me)
         If solutionPath IsNot Nothing Then SolutionFolder = New SolutionHost(Me, solutionPath)
         WindowList = New WindowsHost(Me)
-        CommandList = New CommandsHost(Me)
         MainWindow = New MainWindow(Me)
     End Sub
 
@@ -156,11 +155,6 @@ Public Class CommandsHost
     Public Const CommandSet As String = "{8F1B3A64-2C0E-4B8C-9A3E-6D3C1F0B7A21}"
     Public ReadOnly Items As New List(Of CommandHost)
     Private ReadOnly controls As New Dictionary(Of CommandBarControl, CommandHost)
-    Private ReadOnly host As DteHost
-
-    Public Sub New(ByVal host As DteHost)
-        Me.host = host
-    End Sub
 
     ''' <summary>Adds a named command and its control on the given menu.</summary>
     Public Sub Add(ByVal menu As CommandBarControl, ByVal caption As String, ByVal name As String, ByVal binding As String, ByVal action As Action)

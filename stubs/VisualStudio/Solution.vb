@@ -1,12 +1,10 @@
 ' Visual Studio stand-in: the solution opened from a folder, and its *.vbproj / *.csproj projects.
 Public Class SolutionHost
-    Private ReadOnly host As DteHost
     Public ReadOnly Folder As String
     Public ReadOnly FullName As String
     Public ReadOnly Projects As ProjectsHost
 
     Public Sub New(ByVal host As DteHost, ByVal folder As String)
-        Me.host = host
         Me.Folder = IO.Path.GetFullPath(folder)
         Dim solutionFiles As String() = IO.Directory.GetFiles(Me.Folder, "*.sln")
         FullName = If(solutionFiles.Length > 0, solutionFiles(0), IO.Path.Combine(Me.Folder, IO.Path.GetFileName(Me.Folder) & ".sln"))
