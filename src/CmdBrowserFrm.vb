@@ -197,7 +197,7 @@ Public Class CmdBrowserFrm
                         Else
                             ' Climbs until an ancestor has a following sibling. Reaching the top
                             ' level means the walk is done.
-                            Do Until nextSearchNode.NextNode Is Nothing
+                            Do While nextSearchNode.NextNode Is Nothing
                                 nextSearchNode = nextSearchNode.Parent
                                 If nextSearchNode Is Nothing Then
                                     Return Nothing

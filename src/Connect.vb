@@ -71,6 +71,15 @@ Public Class Connect
     ''' </summary>
     Public Sub OnDisconnection(ByVal RemoveMode As Extensibility.ext_DisconnectMode, ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnDisconnection
         Try
+            ' Dropping the event objects detaches their Handles clauses, so an unloaded add-in gets
+            ' no more build or command bar events. OnConnection attaches them again.
+            buildEvents = Nothing
+            commandBarEventsCmdViewCodeLib = Nothing
+            commandBarEventsCmdOptions = Nothing
+            commandBarEventsOptions = Nothing
+            commandBarEventsAbout = Nothing
+            commandBarEventsCodeLib = Nothing
+
             'Delete any created toolbar buttons
             If Not (mnuAbout Is Nothing) Then
                 mnuAbout.Delete()

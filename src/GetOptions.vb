@@ -19,7 +19,7 @@ Public Class GetOptions
             Catch ex As Exception
                 dbname = ""
             End Try
-            pConnectionString = "user id=allaza;password=YOUR_DB_PASSWORD;data source=" & server & ";persist security info=False;initial catalog=" & dbname
+            pConnectionString = "user id=" & GetSetting("AllaZa", "General", "DBUser", "allaza") & ";password=" & GetSetting("AllaZa", "General", "DBPassword", "YOUR_DB_PASSWORD") & ";data source=" & server & ";persist security info=False;initial catalog=" & dbname
             Return pConnectionString
         End Get
         Set(ByVal Value As String)

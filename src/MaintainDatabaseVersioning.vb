@@ -14,9 +14,9 @@ Public Class MaintainDatabaseVersioning
         Dim ado As New Data.SQLBased.clsDbTier
         Dim strSql As String
         strSql = "CREATE TABLE [dbo].[lkpTestTable] ([StatusID] [int] IDENTITY (1, 1) NOT NULL ,"
-        strSql += "@[StatusDescription] [nvarchar] (50) COLLATE SQL_Latin1_General_CP1_CI_AS NOT NULL "
+        strSql += "[StatusDescription] [nvarchar] (50) COLLATE SQL_Latin1_General_CP1_CI_AS NOT NULL "
         strSql += ") ON [PRIMARY]"
-        strSql += "GO()"
+        strSql += "; "
         strSql += "insert into lkpTestTable (StatusDescription) VALUES ('Arselicked')"
         ado.ExecuteNonQuery(strSql)
     End Sub

@@ -342,11 +342,11 @@ Public Class ucCodeLibrary
         '
         '+++++ Get the selected text from the main IDE +++++
         Dim Sel As EnvDTE.TextSelection
-        ' With no open document the code text is left unset. Otherwise the editor's current
+        ' With no open text document the code text is left unset. Otherwise the editor's current
         ' selection prefills the form.
         If (Not Me.ApplicationObject.ActiveDocument Is Nothing) Then
-            Sel = Me.ApplicationObject.ActiveDocument.Selection
-            fCodeEntry.CodeText = Sel.Text
+            Sel = TryCast(Me.ApplicationObject.ActiveDocument.Selection, EnvDTE.TextSelection)
+            If Not Sel Is Nothing Then fCodeEntry.CodeText = Sel.Text
         End If
         '
         Dim result As DialogResult

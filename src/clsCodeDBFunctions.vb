@@ -26,6 +26,7 @@ Public Class clsCodeDBFunctions
                 aMaintainDatabaseVersioning.CreateDatabaseSettings()
                 Return False
             Else
+                Connect.Close()
                 aMaintainDatabaseVersioning.UpdateDatabaseSettings()
                 Return True
             End If
@@ -66,7 +67,7 @@ Public Class clsCodeDBFunctions
                 nt.IsCode = Not IsDBNull(dr("CodeEntryID"))
                 aNode.Tag = nt
                 ' A null or zero IconID uses image 0, shown as image 1 when selected.
-                If IsDBNull(dr("IconID")) Or dr("IconID") = 0 Then
+                If IsDBNull(dr("IconID")) OrElse dr("IconID") = 0 Then
                     aNode.SelectedImageIndex = 1
                     aNode.ImageIndex = 0
                 Else

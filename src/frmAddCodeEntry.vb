@@ -241,10 +241,10 @@ Public Class frmAddCodeEntry
             End With
 
 
-        Catch
-            ' An exception leaves CodeSaved False and shows no message, unlike the HasError
-            ' branch.
+        Catch ex As Exception
+            ' An exception leaves CodeSaved False and is shown, as in the HasError branch.
             CodeSaved = False
+            MessageBox.Show("Error saving code : " & ex.Message)
         End Try
 
     End Sub
@@ -292,9 +292,10 @@ Public Class frmAddCodeEntry
             End With
 
 
-        Catch
-            ' An exception leaves pCodeUpdated False and shows no message.
+        Catch ex As Exception
+            ' An exception leaves pCodeUpdated False and is shown, as in the HasError branch.
             pCodeUpdated = False
+            MessageBox.Show("Error updating code : " & ex.Message)
         End Try
 
     End Sub

@@ -62,11 +62,9 @@ Public Class frmOptions
     Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim conn As SqlClient.SqlConnection
 
-        ' The builder quotes the typed server and catalog, so a semicolon in either stays part of
-        ' its value.
-        Dim builder As New SqlClient.SqlConnectionStringBuilder()
-        builder.UserID = "Bugspray"
-        builder.Password = "YOUR_PASSWORD"
+        ' The account is the one the add-in connects with. The builder quotes the typed server and
+        ' catalog, so a semicolon in either stays part of its value.
+        Dim builder As New SqlClient.SqlConnectionStringBuilder(GetOptions.ConnectionString)
         builder.DataSource = txtServer.Text
         builder.PersistSecurityInfo = False
         builder.InitialCatalog = txtDatabase.Text

@@ -112,12 +112,12 @@ Public Class frmViewCode
     ' Reset so a caller sees only this click's outcome; the form closes whatever happens.
     pInsertSuccess = False
 
-    If Not pApplicationObject Is Nothing Then
+    ' With no document open in the editor nothing is inserted.
+    If Not pApplicationObject Is Nothing AndAlso Not ApplicationObject.ActiveDocument Is Nothing Then
       If cbInsertAs.SelectedIndex = 0 Then 'insert at cursor
         Dim oSelection As EnvDTE.TextSelection
 
-        ' Assumes a document is open in the editor.
-        oSelection = ApplicationObject.ActiveDocument.Selection
+        oSelection = TryCast(ApplicationObject.ActiveDocument.Selection, EnvDTE.TextSelection)
         If Not oSelection Is Nothing Then
           oSelection.Insert(rtxtCode.Text, 1)
           pInsertSuccess = True
@@ -127,14 +127,16 @@ Public Class frmViewCode
         Dim oEditPoint As EnvDTE.EditPoint
         Dim oUtilities As Utilities
 
-        oDocument = ApplicationObject.ActiveDocument.Object("")
-        oEditPoint = oDocument.EndPoint.CreateEditPoint()
+        oDocument = TryCast(ApplicationObject.ActiveDocument.Object(""), EnvDTE.TextDocument)
+        If Not oDocument Is Nothing Then
+          oEditPoint = oDocument.EndPoint.CreateEditPoint()
 
-        oUtilities = New Utilities(ApplicationObject)
-        'adjust for blank line or line containing "End Module"
-        oEditPoint.LineUp(1)
-        oEditPoint.Insert(rtxtCode.Text)
-        pInsertSuccess = True
+          oUtilities = New Utilities(ApplicationObject)
+          'adjust for blank line or line containing "End Module"
+          oEditPoint.LineUp(1)
+          oEditPoint.Insert(rtxtCode.Text)
+          pInsertSuccess = True
+        End If
       End If
     End If
 

@@ -48,9 +48,9 @@ Partial Public Class ucRTFEditor
             Case 6 'Paste
                 RichTextBox1.Paste()
             Case 8 'Indent
-                RichTextBox1.SelectionRightIndent = RichTextBox1.SelectionRightIndent + 1
-            Case 9 'Deindent
                 RichTextBox1.SelectionIndent = RichTextBox1.SelectionIndent + 1
+            Case 9 'Deindent
+                RichTextBox1.SelectionIndent = RichTextBox1.SelectionIndent - 1
             Case 11 'Undo
                 RichTextBox1.Undo()
             Case 12 'Redo

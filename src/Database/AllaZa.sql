@@ -40,7 +40,7 @@ GO
 CREATE TABLE tblCodeCategory (
     CodeCategoryID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     DisplayCaption nvarchar(255) NOT NULL,
-    IconID int NOT NULL DEFAULT 0,
+    IconID int NULL DEFAULT 0,
     ParentNodeID int NOT NULL,
     CodeEntryID int NULL
 )

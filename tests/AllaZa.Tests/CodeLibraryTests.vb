@@ -120,7 +120,7 @@ Public Class CodeLibraryTests
     End Sub
 
     ' At start the library loads the tree nested by parent, with code entries' icons, and the
-    ' Refresh button loads it again from the database.
+    ' Refresh button loads it again from the database; a category without an icon gets image 0.
     <Fact>
     Public Sub TreeLoadsNestedAndRefreshes()
         Dim root As TreeNode = AddCategory(Nothing, "Root " & unique)
@@ -128,10 +128,14 @@ Public Class CodeLibraryTests
         AddEntry(child, "Leaf " & unique, "x = 1", 3)
         Dim later As Integer
         Call New clsCodeDBFunctions().InsertToDBCodeCategory(later, "Later " & unique, 0, CategoryOf(root), Nothing)
+        Dim noIcon As New AllaZa.Data.SqlParameterBased.clsDBSQLParameterBased
+        noIcon.AddParameter("@id", later, ParameterDirection.Input)
+        noIcon.SelectDataTable("update tblCodeCategory set IconID = null where CodeCategoryID = @id")
         Find(Of Button)(library, "btnRefresh").PerformClick()
         Dim reloaded As TreeNode = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Root " & unique)
         Assert.NotSame(root, reloaded)
         Assert.Equal(New String() {"Child " & unique, "Later " & unique}, reloaded.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+        Assert.Equal(0, reloaded.Nodes(1).ImageIndex)
         Dim leaf As TreeNode = reloaded.Nodes(0).Nodes(0)
         Assert.Equal("Leaf " & unique, leaf.Text)
         Assert.Equal(5, leaf.ImageIndex)
@@ -306,7 +310,7 @@ Public Class CodeLibraryTests
         Assert.Equal(usage + 2, Count("tblCodeUsage"))
     End Sub
 
-    ' Closing the view without inserting logs no usage.
+    ' Closing the view without inserting, or Insert with no document open, logs no usage.
     <Fact>
     Public Sub ViewWithoutInsertLogsNoUsage()
         Dim category As TreeNode = AddCategory(Nothing, "Look " & unique)
@@ -314,7 +318,10 @@ Public Class CodeLibraryTests
         Dim usage As Integer = Count("tblCodeUsage")
         WhenShown(Of frmViewCode)(Sub(f) Find(Of Button)(f, "btnClose").PerformClick())
         ChooseFromMenu(library, entry, "View...")
+        WhenShown(Of frmViewCode)(Sub(f) Find(Of Button)(f, "btnInsert").PerformClick())
+        ChooseFromMenu(library, entry, "View...")
         Assert.Equal(usage, Count("tblCodeUsage"))
+        Assert.DoesNotContain("Error inserting code", host.WindowList.OutputPane("CodeManager").Text.ToString())
     End Sub
 
     ' Search finds an entry by a word of its caption, with title, date and user, and a double-click

@@ -7,7 +7,8 @@ Public Class DataTests
         UseDatabase()
     End Sub
 
-    ' Data access: a stored procedure's OUTPUT parameter, read back by SQL text and a parameter.
+    ' Data access: a stored procedure's OUTPUT parameter, read back by SQL text and a parameter;
+    ' collected parameters serve a second call too.
     <Fact>
     Public Sub StoredProcedureSqlTextAndParameterisedSql()
         Dim sp As New clsDBTierStoredProc
@@ -16,9 +17,11 @@ Public Class DataTests
         sp.AddParameter("@IconID", 0, ParameterDirection.Input)
         sp.AddParameter("@ParentNodeID", -1, ParameterDirection.Input)
         sp.ExecuteNonQuery("proc_AddCategoryEntry")
+        Dim first As Integer = CInt(sp.GetOutputParameterValue("@CodeCategoryID"))
+        sp.ExecuteNonQuery("proc_AddCategoryEntry")
         Assert.False(sp.HasError, sp.ErrorMessage)
         Dim id As Integer = CInt(sp.GetOutputParameterValue("@CodeCategoryID"))
-        Assert.True(id > 0)
+        Assert.Equal(first + 1, id)
 
         Assert.Equal(CStr(id), New clsDbTier().GetDataScalar("select max(CodeCategoryID) from tblCodeCategory"))
         Dim parameterised As New clsDBSQLParameterBased
@@ -27,6 +30,20 @@ Public Class DataTests
         Assert.False(parameterised.HasError, parameterised.ErrorMessage)
         Assert.Equal("Data test", table.Rows(0)("DisplayCaption"))
         Assert.Equal(-1, table.Rows(0)("ParentNodeID"))
+        Assert.Equal(1, parameterised.SelectDataTable("select DisplayCaption from tblCodeCategory where CodeCategoryID = @id").Rows.Count)
+    End Sub
+
+    ' Closing a reader frees its connection: with a pool of one, the next call gets it.
+    <Fact>
+    Public Sub ClosingAReaderFreesItsConnection()
+        Dim onePooled As String = AllaZa.GetOptions.ConnectionString & ";Max Pool Size=1;Connect Timeout=3"
+        Dim sp As New clsDBTierStoredProc
+        sp.ConnectionString = onePooled
+        sp.GetDataReader("proc_SelectCodeCategories").Close()
+        sp.GetDataReader("proc_SelectCodeCategories").Close()
+        Assert.False(sp.HasError, sp.ErrorMessage)
+        Call New clsDbTier(onePooled).GetDataReader("select 1").Close()
+        Assert.Equal("1", New clsDbTier(onePooled).GetDataScalar("select 1"))
     End Sub
 
     ' A failing call is only recorded when HandleExceptions is True, and thrown when it is False.

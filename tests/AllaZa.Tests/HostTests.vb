@@ -26,16 +26,20 @@ Public Class HostTests
         host.Disconnect()
     End Sub
 
-    ' Unloading removes the menu items, the popup and the toolbar, and hides the tool window.
+    ' Unloading removes the menu items, the popup and the toolbar, and hides the tool window; a
+    ' later build no longer reaches the add-in.
     <Fact>
     Public Sub UnloadingTheAddIn()
-        Dim host As DteHost = LoadAddIn()
+        Dim folder As String = Solution("1.0.41.0")
+        Dim host As DteHost = LoadAddIn(folder)
         Dim popup As CommandBarControl = AddInPopup(host)
         host.Disconnect()
         Assert.Empty(popup.Controls.Items)
         Assert.Empty(host.Bars("MenuBar").Controls("Tools").Controls.Items)
         Assert.Null(host.Bars("CodeManager Tools"))
         Assert.False(host.WindowList.ToolWindows.Single().Visible)
+        host.Build("Release")
+        Assert.Contains("AssemblyVersion(""1.0.41.0"")", AssemblyInfo(folder, 0))
     End Sub
 
     ' Menu and toolbar commands: Code Manager shows the tool window again, Options opens frmOptions,
@@ -112,7 +116,7 @@ Public Class HostTests
     End Sub
 
     ' The command browser lists the host's commands and bars, finds a command and shows its
-    ' information.
+    ' information; Find Next climbs out of a menu's last item to the next bar.
     <Fact>
     Public Sub CommandBrowser()
         Dim host As DteHost = LoadAddIn()
@@ -134,6 +138,17 @@ Public Class HostTests
         Find(Of Button)(browser, "informationButton").PerformClick()
         Assert.Contains("Name: Build.BuildRelease", info)
         Assert.Contains("GUID: " & CommandsHost.CommandSet, info)
+
+        Dim said As New List(Of String)
+        AnswerMessageBox("OK", said)
+        Find(Of TextBox)(browser, "searchTextBox").Text = "Code Manager"
+        Find(Of Button)(browser, "searchButton").PerformClick()
+        Assert.Equal("MenuBar", tree.SelectedNode.Parent.Parent.Parent.Text)
+        Find(Of Button)(browser, "searchButton").PerformClick()
+        Assert.Equal("CodeManager Tools", tree.SelectedNode.Parent.Text)
+        Assert.Equal("Tool Bars", tree.SelectedNode.Parent.Parent.Text)
+        Find(Of Button)(browser, "searchButton").PerformClick()
+        Assert.Equal(New String() {"Search Complete"}, said.ToArray())
         browser.Close()
         host.Disconnect()
     End Sub

@@ -154,7 +154,7 @@ Namespace Data.SQLBased
                 ClearError()
                 OpenConnection()
                 command = New SqlCommand(Sql, Conn)
-                dr = command.ExecuteReader()
+                dr = command.ExecuteReader(CommandBehavior.CloseConnection)
                 Return dr
             Catch ex As SqlException
                 SetError(ex.Message)
@@ -296,8 +296,9 @@ Namespace Data.SQLBased
                 newSql = newSql & " " & Where
             End If
             Dim Command As New SqlCommand(newSql, Conn)
-            Dim dr As SqlDataReader = command.ExecuteReader
+            Dim dr As SqlDataReader
             Try
+                dr = command.ExecuteReader
                 If dr.Read() Then
                     If Not IsDBNull(dr.Item("MaxID")) Then
                         GetLatestRecordID = dr.Item("MaxID")
@@ -315,7 +316,7 @@ Namespace Data.SQLBased
                     Throw New Exception("Error in DeleteData : " + ex.Message, ex)
                 End If
             Finally
-                dr.Close()
+                If Not dr Is Nothing Then dr.Close()
                 Conn.Close()
             End Try
 

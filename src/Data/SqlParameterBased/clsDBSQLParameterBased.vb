@@ -119,6 +119,8 @@ Namespace Data.SqlParameterBased
             Finally
                 ' con is Nothing if the connection constructor threw, so this check guards Close.
                 If Not con Is Nothing Then con.Close()
+                ' Frees the collected parameters for the next call.
+                If Not da.SelectCommand Is Nothing Then da.SelectCommand.Parameters.Clear()
                 SelectDataTable = dt2
             End Try
         End Function

@@ -187,14 +187,18 @@ Namespace Data.StoredProcedure
 					myConnection.Close()
 				End If
 				GetDataTable = myDataTable
-				For Each dataParam In pParamCollection
-					If dataParam.Direction <> ParameterDirection.Output  _
-					  Then
-						dataParam.Value =  _
-					  mySQLAdapter.SelectCommand.Parameters(dataParam. _
-							ParameterName).Value
-					End If
-				Next
+				If Not mySQLAdapter.SelectCommand Is Nothing Then
+					For Each dataParam In pParamCollection
+						If dataParam.Direction <> ParameterDirection.Output  _
+						  Then
+							dataParam.Value =  _
+						  mySQLAdapter.SelectCommand.Parameters(dataParam. _
+								ParameterName).Value
+						End If
+					Next
+					' Frees the collected parameters for the next call.
+					mySQLAdapter.SelectCommand.Parameters.Clear()
+				End If
 			End Try
 		End Function
 
@@ -227,13 +231,17 @@ Namespace Data.StoredProcedure
 				If conn Is Nothing = False Then
 					conn.Close()
 				End If
-				For Each dataParam In pParamCollection
-					If dataParam.Direction <> ParameterDirection.Output  _
-					  Then
-						dataParam.Value =  _
-					  command.Parameters(dataParam.ParameterName).Value
-					End If
-				Next
+				If Not command Is Nothing Then
+					For Each dataParam In pParamCollection
+						If dataParam.Direction <> ParameterDirection.Output  _
+						  Then
+							dataParam.Value =  _
+						  command.Parameters(dataParam.ParameterName).Value
+						End If
+					Next
+					' Frees the collected parameters for the next call.
+					command.Parameters.Clear()
+				End If
 			End Try
 			ExecuteScalar = myScalar
 		End Function
@@ -265,13 +273,17 @@ Namespace Data.StoredProcedure
 				If conn Is Nothing = False Then
 					conn.Close()
 				End If
-				For Each dataParam In pParamCollection
-					If dataParam.Direction <> ParameterDirection.Output  _
-					  Then
-						dataParam.Value =  _
-					  Cmd.Parameters(dataParam.ParameterName).Value
-					End If
-				Next
+				If Not Cmd Is Nothing Then
+					For Each dataParam In pParamCollection
+						If dataParam.Direction <> ParameterDirection.Output  _
+						  Then
+							dataParam.Value =  _
+						  Cmd.Parameters(dataParam.ParameterName).Value
+						End If
+					Next
+					' Frees the collected parameters for the next call.
+					Cmd.Parameters.Clear()
+				End If
 			End Try
 			ExecuteNonQuery = rowsAff
 		End Function
@@ -280,19 +292,22 @@ Namespace Data.StoredProcedure
 			As SqlDataReader
 			Dim reader As SqlDataReader
 			Dim dataParam As SqlParameter
+			Dim Connect As SqlConnection
 			Try
 				ClearError()
-				Dim Connect As New SqlConnection(ConnectionString)
+				Connect = New SqlConnection(ConnectionString)
 				Dim Command As New SqlCommand(ProcedureName, Connect)
 				Command.CommandType = CommandType.StoredProcedure
 				For Each dataParam In pParamCollection
 					Command.Parameters.Add(dataParam)
 				Next
 				Connect.Open()
-				reader = Command.ExecuteReader()
+				' Closing the reader closes its connection.
+				reader = Command.ExecuteReader(CommandBehavior.CloseConnection)
 
 			Catch ex As Exception
 				SetError(ex.Message)
+				If Not Connect Is Nothing Then Connect.Close()
 				If HandleExceptions = False Then
 					Throw New Exception("Error in ExecuteScalar : " +  _
 										ex.Message, ex)
