@@ -34,7 +34,7 @@ Public Class ucCodeLibrary
     Private aCodeDBFunctions As New clsCodeDBFunctions
     Private aClsWinAuth As New clsWinAuthentication
 
-    Private Sub usCodeLibrary_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ucCodeLibrary_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         InitialiseControl()
     End Sub
     Private Sub InitialiseControl()
