@@ -196,8 +196,6 @@ Public Class Connect
                 objControl.HostUserControl(objAssembly.Location, "AllaZa.ucCodeLibrary")
                 windowToolWindow.Activate()
 
-                Dim cstrCommandBarName As String = "Tools"
-
                 Try
                     CreateOfficeToolBar()
 
@@ -321,12 +319,9 @@ Public Class Connect
             ' "Debug" build passes the second test because 1 > 0. IndexOf is case-sensitive, so a
             ' configuration named "release" matches neither test.
             If ((ProjectConfig.IndexOf("Release") > -1 And intBuildOption < 2) Or (ProjectConfig.IndexOf("Debug") > -1 And intBuildOption > 0)) Then
-                Dim strProject As String
-                strProject = Project
-
                 ' This runs once for each project configuration as its build begins, so the
                 ' version numbers change before that project compiles.
-                VersionControl.BuildNumberAutomation(strProject)
+                VersionControl.BuildNumberAutomation(Project)
 
             Else
                 ' One message per project configuration that is not selected by BuildOption.

@@ -38,7 +38,7 @@ Public Class VersionControl
             ' named "App" also matches "MyApp.csproj".
             For Each p1 In DTE.Solution.Projects.DTE.GetObject("CSharpProjects")
                 projectfullpath = CStr(p1.Properties.Item("FullPath").Value)
-                If theBuildingProjectFileName.ToString.IndexOf(p1.Name) >= 0 Then
+                If theBuildingProjectFileName.IndexOf(p1.Name) >= 0 Then
                     ' The path and file name are concatenated with no separator added, so FullPath
                     ' must already end in one.
                     ModifyBuildNumber(projectfullpath + theAssemblyInfoFilePathcsharp, p1.Name)
@@ -47,7 +47,7 @@ Public Class VersionControl
             ' VB Projects
             For Each p1 In DTE.Solution.Projects.DTE.GetObject("VBProjects")
                 projectfullpath = CStr(p1.Properties.Item("FullPath").Value)
-                If theBuildingProjectFileName.ToString.IndexOf(p1.Name) >= 0 Then
+                If theBuildingProjectFileName.IndexOf(p1.Name) >= 0 Then
                     ModifyBuildNumber(projectfullpath + theAssemblyInfoFilePathvb, p1.Name)
                 End If
             Next
@@ -226,8 +226,8 @@ Public Class VersionControl
 
             ' Only the current day and month form the result, each two digits. 5 March gives
             ' "0503".
-            theBuildNumber = theBuildNumber & CStr(Format(theCurrentDate.Day, "00"))
-            theBuildNumber = theBuildNumber & CStr(Format(theCurrentDate.Month, "00"))
+            theBuildNumber = theBuildNumber & Format(theCurrentDate.Day, "00")
+            theBuildNumber = theBuildNumber & Format(theCurrentDate.Month, "00")
             Return theBuildNumber
         Catch e As Exception
             ' After this the function ends without a Return and yields Nothing.

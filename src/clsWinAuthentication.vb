@@ -89,7 +89,7 @@ Public Class clsWinAuthentication
         Dim strUser As String()
 
         Dim winUser As WindowsPrincipal = New WindowsPrincipal(WindowsIdentity.GetCurrent)
-        strUser = winUser.Identity.Name.ToString.Split(CChar("\"))
+        strUser = winUser.Identity.Name.Split("\"c)
 
         pWinUser = strUser(1)
         pWinDomain = strUser(0)
@@ -102,7 +102,7 @@ Public Class clsWinAuthentication
         Dim strUser As String()
         Try
             Dim winUser As WindowsPrincipal = New WindowsPrincipal(WindowsIdentity.GetCurrent)
-            strUser = winUser.Identity.Name.ToString.Split(CChar("\"))
+            strUser = winUser.Identity.Name.Split("\"c)
 
             pWinUser = strUser(1)
             pWinDomain = strUser(0)
@@ -142,7 +142,7 @@ Public Class clsWinAuthentication
             ' Matches the stored domain and user, joined by a backslash, against the full identity
             ' name. Single quotes are doubled so a name containing one stays inside the SQL string
             ' literal.
-            strSQL = "select * from tbluser where WinDomain + '\' + WinUser = '" & aUser.Identity.Name.ToString.Replace("'", "''") & "'"
+            strSQL = "select * from tbluser where WinDomain + '\' + WinUser = '" & aUser.Identity.Name.Replace("'", "''") & "'"
             rec = aclsDB.GetDataReader(strSQL)
             If rec.Read Then
                 pUserID = CInt(rec("User_ID").ToString)

@@ -52,10 +52,8 @@ Public Class frmViewCode
 #Region " Form Methods "
 
   Private Sub InitialiseCodeDetails(ByVal CodeEntryID As Integer)
-    Dim odtsCode As AllaZa.Data.StoredProcedure.clsDBTierStoredProc
     Dim drCode As SqlClient.SqlDataReader
 
-    odtsCode = New AllaZa.Data.StoredProcedure.clsDBTierStoredProc
     ' Chosen before the lookup so "At cursor" stays selected even when loading fails.
     cbInsertAs.SelectedIndex = 0
 

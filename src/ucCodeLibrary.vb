@@ -129,7 +129,6 @@ Public Class ucCodeLibrary
         End If
     End Sub
     Private Sub handleEditCategoryClick(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim nCategory As New TreeNode
         Dim nodeTag As New clsNodeTag
         Dim fCategory As New frmAddCategory
         fCategory.TitleText = "Edit Category Name"
