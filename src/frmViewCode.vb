@@ -117,7 +117,7 @@ Public Class frmViewCode
 
         oSelection = TryCast(ApplicationObject.ActiveDocument.Selection, EnvDTE.TextSelection)
         If Not oSelection Is Nothing Then
-          oSelection.Insert(rtxtCode.Text, 1)
+          oSelection.Insert(rtxtCode.Text, EnvDTE.vsInsertFlags.vsInsertFlagsCollapseToEnd)
           pInsertSuccess = True
         End If
       Else  'add to end of module
