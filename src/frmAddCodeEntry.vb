@@ -379,7 +379,7 @@ Public Class frmAddCodeEntry
     End Sub
 
     '******************************************************************************
-    ' procedure:    Button2_Click
+    ' procedure:    btngrab_Click
     ' Descrip:      Button to grab the current selection, method or file from the IDE
     ' Called By:
     ' Calls:
@@ -387,7 +387,7 @@ Public Class frmAddCodeEntry
     '               e
     ' Revisions:    
     '******************************************************************************
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btngrab.Click
+    Private Sub btngrab_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btngrab.Click
         Dim oTextSel As EnvDTE.TextSelection
         Dim oTextDoc As EnvDTE.TextDocument
         Dim sText As String
