@@ -19,22 +19,22 @@ Partial Public Class frmTestUserControls
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
-    Friend WithEvents UsCodeLibrary1 As ucCodeLibrary
-    Friend WithEvents UsCodeLibrary2 As ucCodeLibrary
-    Friend WithEvents UsCodeLibrary3 As ucCodeLibrary
+    Friend WithEvents UcCodeLibrary1 As ucCodeLibrary
+    Friend WithEvents UcCodeLibrary2 As ucCodeLibrary
+    Friend WithEvents UcCodeLibrary3 As ucCodeLibrary
     Friend WithEvents SqlConnection1 As System.Data.SqlClient.SqlConnection
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Me.UsCodeLibrary3 = New ucCodeLibrary
+        Me.UcCodeLibrary3 = New ucCodeLibrary
         Me.SqlConnection1 = New System.Data.SqlClient.SqlConnection
         Me.SuspendLayout()
         '
-        'UsCodeLibrary3
+        'UcCodeLibrary3
         '
-        Me.UsCodeLibrary3.ApplicationObject = Nothing
-        Me.UsCodeLibrary3.Location = New System.Drawing.Point(40, 32)
-        Me.UsCodeLibrary3.Name = "UsCodeLibrary3"
-        Me.UsCodeLibrary3.Size = New System.Drawing.Size(184, 432)
-        Me.UsCodeLibrary3.TabIndex = 0
+        Me.UcCodeLibrary3.ApplicationObject = Nothing
+        Me.UcCodeLibrary3.Location = New System.Drawing.Point(40, 32)
+        Me.UcCodeLibrary3.Name = "UcCodeLibrary3"
+        Me.UcCodeLibrary3.Size = New System.Drawing.Size(184, 432)
+        Me.UcCodeLibrary3.TabIndex = 0
         '
         'SqlConnection1
         '
@@ -45,7 +45,7 @@ Partial Public Class frmTestUserControls
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(264, 502)
-        Me.Controls.Add(Me.UsCodeLibrary3)
+        Me.Controls.Add(Me.UcCodeLibrary3)
         Me.Name = "frmTestUserControls"
         Me.Text = "frmTestUserControls"
         Me.ResumeLayout(False)

@@ -20,17 +20,17 @@ Public Class frmTestUserControls
 
 #Region " Application Object "
     ''' <summary>
-    ''' Passes the DTE straight through to UsCodeLibrary3, so this form keeps no copy; reading
+    ''' Passes the DTE straight through to UcCodeLibrary3, so this form keeps no copy; reading
     ''' returns whatever the control holds.
     ''' </summary>
     Public Property applicationObject() As EnvDTE.DTE
 
         Get
-            Return Me.UsCodeLibrary3.ApplicationObject
+            Return Me.UcCodeLibrary3.ApplicationObject
 
         End Get
         Set(ByVal Value As EnvDTE.DTE)
-            Me.UsCodeLibrary3.ApplicationObject = Value
+            Me.UcCodeLibrary3.ApplicationObject = Value
         End Set
     End Property
 #End Region
