@@ -118,6 +118,8 @@ Public Class MainWindow
     Public Sub ShowToolWindow(ByVal window As WindowHost, ByVal visible As Boolean)
         Dim page As TabPage = toolPages(window)
         If visible AndAlso Not ToolTabs.TabPages.Contains(page) Then ToolTabs.TabPages.Add(page)
+        ' The editor takes the focus first, or Mono's TabControl enters the tab it no longer has.
+        If Not visible Then Editor.Select()
         If Not visible AndAlso ToolTabs.TabPages.Contains(page) Then ToolTabs.TabPages.Remove(page)
         If visible Then ToolTabs.SelectedTab = page
     End Sub

@@ -42,15 +42,18 @@ Public Class HostTests
         Assert.Contains("AssemblyVersion(""1.0.41.0"")", AssemblyInfo(folder, 0))
     End Sub
 
-    ' Menu and toolbar commands: Code Manager shows the tool window again, Options opens frmOptions,
-    ' Help frmAbout.
+    ' Menu and toolbar commands: Code Manager shows the tool window again, closed while its tree has
+    ' the focus, Options opens frmOptions, Help frmAbout.
     <Fact>
     Public Sub MenuAndToolbarCommands()
         Dim host As DteHost = LoadAddIn()
         Dim window As WindowHost = host.WindowList.ToolWindows.Single()
+        Dim tree As TreeView = Find(Of TreeView)(OpenLibrary(host), "tvMain")
+        Assert.True(tree.Focus())
         window.Visible = False
         host.Bars("CodeManager Tools").Controls("Code Manager").Execute()
         Assert.True(window.Visible)
+        Assert.True(tree.Visible)
 
         Dim optionsShown As Boolean
         WhenShown(Of frmOptions)(Sub(f)
@@ -65,7 +68,7 @@ Public Class HostTests
         Assert.False(about.Modal)
         Assert.StartsWith("CodeManager", about.Controls.OfType(Of Label)().Single().Text)
         about.Close()
-        host.Disconnect()
+        host.MainWindow.Close()
     End Sub
 
     Private Shared Function Solution(ByVal ParamArray versions As String()) As String
